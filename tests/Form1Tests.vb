@@ -139,7 +139,7 @@ Public Class Form1Tests
                 pictures += 1
             Next
         Next
-        ' Chapter 1's plain <img> is not saved.
+        ' Neither chapter 1's <img> without a class nor chapter 3's of another class is saved.
         Assert.Equal(4, pictures)
         Assert.Equal(4, Directory.GetFiles(Path.Combine(dir, "image")).Length)
         f.Close()
