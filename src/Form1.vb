@@ -15,11 +15,14 @@ Public Class Form1
     Private imagefilepath As String = ""
     Private htmlfilepaht As String = ""
     Private Sub Button3_Click(sender As System.Object, e As System.EventArgs) Handles Button3.Click
+        ' An empty box has no address to fetch, and Substring(Length - 1) needs at least one
+        ' character.
+        If TextBox2.Text.Trim = "" Then
+            Exit Sub
+        End If
         Button3.Enabled = False
         Button4.Enabled = False
         TextBox1.Enabled = False
-        ' The box must not be empty here, since Substring(Length - 1) needs at least one
-        ' character.
         If TextBox2.Text.Substring(TextBox2.Text.Length - 1) <> "/" Then
             TextBox2.Text &= "/"
         End If
@@ -90,6 +93,10 @@ Public Class Form1
             threada.Abort()
         End If
         sfjs = True
+        ' With no download under way, threada was the list thread, whose end marker is sent here.
+        If wzzsa = wzzs Then
+            lswtlistview1("总数", "", "")
+        End If
     End Sub
     Private wzzs As Integer = 0
     Private wzzsa As Integer = 0
@@ -97,10 +104,14 @@ Public Class Form1
     ''' Runs on a pool thread. jd is both the ListView row and the page file number.
     ''' </summary>
     Public Sub getwebpageimg(aa As zdl)
-        ' sfjs is checked only here, so items that have already started still finish.
-        If sfjs = True Then Exit Sub
-        Dim htmlwhds As New HtmlAgilityPack.HtmlDocument
         Dim Dddd As New xzwzwt(AddressOf xzwajjj)
+        ' sfjs is checked only here, so items that have already started still finish. One that
+        ' has not is reported as Nothing, so that the run still ends.
+        If sfjs = True Then
+            Me.Invoke(Dddd, New Object() {Nothing})
+            Exit Sub
+        End If
+        Dim htmlwhds As New HtmlAgilityPack.HtmlDocument
         Dim cwrn As New zalsafen.gzjy
         htmlwhds.DocumentNode.InnerHtml = cwrn.a(aa.itemsubtext)
         Dim ddddsd = htmlwhds.DocumentNode.SelectNodes("//img")
@@ -116,14 +127,17 @@ Public Class Form1
                     ' suffix keeps names of different chapters apart within one tick.
                     Dim fdsfs As String = nowtime.ToString("mmssffff_") & aa.jd.ToString & ".gif"
                     Try
-                        My.Computer.Network.DownloadFile(New Uri(tt.Attributes("src").Value), imagefilepath & "\" & fdsfs, "", "", False, 100000, True, FileIO.UICancelOption.DoNothing)
+                        My.Computer.Network.DownloadFile(New Uri(New Uri(aa.itemsubtext), tt.Attributes("src").Value), imagefilepath & "\" & fdsfs, "", "", False, 100000, True, FileIO.UICancelOption.DoNothing)
                     Catch ex As Exception
                     End Try
-                    ' There is no retry cap; the loop ends only once the file exists.
-                    Do Until File.Exists(imagefilepath & "\" & fdsfs)
+                    ' A relative src is taken from the chapter's address. Three more tries at most; a
+                    ' picture that can't be had is then left missing.
+                    Dim cs As Integer = 0
+                    Do Until File.Exists(imagefilepath & "\" & fdsfs) OrElse cs = 3
                         Application.DoEvents()
+                        cs = cs + 1
                         Try
-                            My.Computer.Network.DownloadFile(New Uri(tt.Attributes("src").Value), imagefilepath & "\" & fdsfs, "", "", False, 100000, True, FileIO.UICancelOption.DoNothing)
+                            My.Computer.Network.DownloadFile(New Uri(New Uri(aa.itemsubtext), tt.Attributes("src").Value), imagefilepath & "\" & fdsfs, "", "", False, 100000, True, FileIO.UICancelOption.DoNothing)
                         Catch ex As Exception
                         End Try
                     Loop
@@ -147,29 +161,42 @@ Public Class Form1
     End Sub
     Private sfjs As Boolean = False
     Public Sub xzwajjj(aa As zdl)
-        ' Row jd must still be the same chapter, which holds because list fetching stays disabled
-        ' during downloads.
-        ListView1.Items(aa.jd).BackColor = Color.FromArgb(0, 178, 191)
-        ListView1.EnsureVisible(aa.jd)
-        wzzsa = wzzsa + 1
+        ' Nothing is a chapter that 停止下载 kept from starting: it leaves the total.
+        If IsNothing(aa) Then
+            wzzs = wzzs - 1
+        Else
+            ' Row jd must still be the same chapter, which holds because list fetching stays
+            ' disabled during downloads.
+            ListView1.Items(aa.jd).BackColor = Color.FromArgb(0, 178, 191)
+            ListView1.EnsureVisible(aa.jd)
+            wzzsa = wzzsa + 1
+        End If
         Label3.Text = wzzsa.ToString & " / " & wzzs.ToString
         If wzzsa = wzzs Then
             Button3.Enabled = True
             Button4.Enabled = True
             TextBox1.Enabled = True
-            MsgBox("当前小说已经全部下载完成")
+            If sfjs = False Then
+                MsgBox("当前小说已经全部下载完成")
+            End If
         End If
     End Sub
     Private Sub Button4_Click(sender As System.Object, e As System.EventArgs) Handles Button4.Click
-        ' Non-numeric text throws here.
-        Dim dksjshu = Convert.ToInt32(TextBox1.Text)
+        ' Non-numeric text stays 0 and gets the range message.
+        Dim dksjshu As Integer = 0
+        Integer.TryParse(TextBox1.Text, dksjshu)
         If dksjshu < 1 Or dksjshu > 50 Then
             MsgBox("请重新设置线程数,线程数限制为: 1 - 50 ")
             Exit Sub
         End If
+        ' With no chapters, no work item would ever turn the buttons back on.
+        If ListView1.Items.Count = 0 Then
+            Exit Sub
+        End If
         dirpath = ""
-        FolderBrowserDialog1.ShowDialog()
-        dirpath = FolderBrowserDialog1.SelectedPath
+        If FolderBrowserDialog1.ShowDialog() = DialogResult.OK Then
+            dirpath = FolderBrowserDialog1.SelectedPath
+        End If
         If dirpath.Trim = "" Then
             Exit Sub
         End If
@@ -183,10 +210,10 @@ Public Class Form1
         Button3.Enabled = False
         Button4.Enabled = False
         TextBox1.Enabled = False
-        ' Add throws on a repeated chapter title, before any download starts.
-        Dim Dictionary1 As New Dictionary(Of String, String)
+        ' A list, as chapter titles may repeat.
+        Dim Dictionary1 As New List(Of KeyValuePair(Of String, String))
         For ai As Integer = 0 To ListView1.Items.Count - 1
-            Dictionary1.Add(ListView1.Items(ai).Text, ListView1.Items(ai).SubItems(1).Text)
+            Dictionary1.Add(New KeyValuePair(Of String, String)(ListView1.Items(ai).Text, ListView1.Items(ai).SubItems(1).Text))
         Next
         ' threada now holds the index thread, so stopping aborts only that thread; pool items stop
         ' through sfjs.
@@ -207,20 +234,19 @@ Public Class Form1
             System.Threading.ThreadPool.QueueUserWorkItem(AddressOf getwebpageimg, ra1)
         Next
     End Sub
-    Public Sub scsy(wzlist As Dictionary(Of String, String))
+    Public Sub scsy(wzlist As List(Of KeyValuePair(Of String, String)))
         Dim bb As String = My.Resources.首页导航
         Dim aa As String = ""
         Dim hfds As Integer = 0
         For Each webwzlinks As KeyValuePair(Of String, String) In wzlist
-            ' hfds counts from 0 in list order, matching the jd file numbers, as long as
-            ' enumeration follows insertion order.
+            ' hfds counts from 0 in list order, matching the jd file numbers.
             aa = aa & "<li><a href='page/" & hfds.ToString & ".html'>" & htmltext(webwzlinks.Key) & "</a></li>"
             hfds = hfds + 1
         Next
         bb = bb.Replace("小说列表", aa)
         Dim Htmlwz As New HtmlAgilityPack.HtmlDocument
         Dim qqw As New zalsafen.gzjy
-        Htmlwz.DocumentNode.InnerHtml = qqw.a(TextBox2.Text)
+        Htmlwz.DocumentNode.InnerHtml = qqw.a(Me.Invoke(New Func(Of String)(Function() TextBox2.Text)))
         Dim ddd = Htmlwz.DocumentNode.SelectSingleNode("//div/h1")
         If Not IsNothing(ddd) Then
             bb = bb.Replace("小说名称", htmltext(ddd.InnerText))

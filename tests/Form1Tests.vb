@@ -20,8 +20,8 @@ Public Class Form1Tests
         Return done()
     End Function
 
-    ''' <summary>Answers each modal window over main (folder dialog, message box) with its default button.</summary>
-    Private Shared Function Answer(main As Form) As List(Of String)
+    ''' <summary>Answers each modal window over main (folder dialog, message box) with its default button, or cancels the folder dialog.</summary>
+    Private Shared Function Answer(main As Form, Optional cancelFolder As Boolean = False) As List(Of String)
         Dim answered As New List(Of Form)
         Dim names As New List(Of String)
         Dim t As New Timer With {.Interval = 100}
@@ -30,7 +30,8 @@ Public Class Form1Tests
                                    If w IsNot main AndAlso w.AcceptButton IsNot Nothing AndAlso Not answered.Contains(w) Then
                                        answered.Add(w)
                                        names.Add(w.GetType().Name)
-                                       w.AcceptButton.PerformClick()
+                                       Dim button = If(cancelFolder AndAlso w.CancelButton IsNot Nothing, w.CancelButton, w.AcceptButton)
+                                       button.PerformClick()
                                        Exit For
                                    End If
                                Next
@@ -108,10 +109,12 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub ListFetchOfAPageWithoutChaptersLeavesTheListEmpty()
-        Dim f = FetchList("http://www.biquge.com/0_999")
-        Assert.Empty(f.ListView1.Items)
-        f.Close()
+    Public Sub ListFetchOfAPageWithoutChaptersOrOfAnEmptyAddressLeavesTheListEmpty()
+        For Each address In {"http://www.biquge.com/0_999", ""}
+            Dim f = FetchList(address)
+            Assert.Empty(f.ListView1.Items)
+            f.Close()
+        Next
     End Sub
 
     <Fact>
@@ -146,34 +149,66 @@ Public Class Form1Tests
     End Sub
 
     <Fact>
-    Public Sub ThreadCountOutsideOneToFiftyCreatesNothing()
+    Public Sub DownloadEndsWithRepeatedTitlesAndPicturesThatCannotBeHad()
         Dim f = Open()
+        For Each chapter In {"4", "1"}
+            f.ListView1.Items.Add(New ListViewItem({"第一章", novel & "/" & chapter & ".html"}))
+        Next
         Dim dir = NewFolder()
         f.FolderBrowserDialog1.SelectedPath = dir
         Dim answered = Answer(f)
-        For Each count In {"0", "51"}
+        f.Button4.PerformClick()
+        Assert.True(WaitFor(Function() answered.Count = 2))
+        Assert.Equal("2 / 2", f.Label3.Text)
+        Dim index = Net.WebUtility.HtmlDecode(File.ReadAllText(Path.Combine(dir, "index.html")))
+        Assert.Contains("<li><a href='page/0.html'>第一章</a></li><li><a href='page/1.html'>第一章</a></li>", index)
+        ' Chapter 4's relative ../files/1.gif is saved beside chapter 1's picture; its /files/2.gif can't be had.
+        Assert.Equal(2, Directory.GetFiles(Path.Combine(dir, "image")).Length)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub StartCreatesNothingWithABadThreadCountNoChaptersOrACancelledFolder()
+        Dim f = Open()
+        Dim dir = NewFolder()
+        f.FolderBrowserDialog1.SelectedPath = dir
+        Dim answered = Answer(f, True)
+        For Each count In {"0", "51", "10"}
             f.TextBox1.Text = count
             f.Button4.PerformClick()
         Next
         Assert.Equal({"MessageBoxForm", "MessageBoxForm"}, answered)
+        f.ListView1.Items.Add(New ListViewItem({"第一章", novel & "/1.html"}))
+        f.Button4.PerformClick()
+        Assert.Equal({"MessageBoxForm", "MessageBoxForm", "DialogForm"}, answered)
+        Assert.True(f.Button3.Enabled AndAlso f.Button4.Enabled AndAlso f.TextBox1.Enabled)
         Assert.Empty(Directory.GetFileSystemEntries(dir))
         f.Close()
     End Sub
 
     <Fact>
-    Public Sub StopLeavesChaptersNotYetStartedUnwritten()
+    Public Sub StopEndsAListFetchOrLeavesChaptersNotYetStartedUnwritten()
         Dim f = Open()
+        f.Button3.PerformClick()
+        f.Button5.PerformClick()
+        Assert.True(WaitFor(Function() f.Button3.Enabled AndAlso f.Button4.Enabled AndAlso f.TextBox1.Enabled))
+        f.ListView1.Items.Clear()
         For i = 0 To 29
             f.ListView1.Items.Add(New ListViewItem({"第" & i & "章", novel & "/1.html"}))
         Next
         Dim dir = NewFolder()
         f.FolderBrowserDialog1.SelectedPath = dir
-        Answer(f)
+        Dim answered = Answer(f)
         f.Button4.PerformClick()
         f.Button5.PerformClick()
         ' Without the stop, all 30 chapters are done well within this wait.
         Assert.False(WaitFor(Function() f.Label3.Text = "30 / 30", 5))
-        Assert.InRange(Directory.GetFiles(Path.Combine(dir, "page")).Length, 0, 29)
+        Dim pages = Directory.GetFiles(Path.Combine(dir, "page")).Length
+        Assert.InRange(pages, 0, 29)
+        ' The chapters started before the stop are done, the buttons are back, and no message says all are.
+        Assert.True(f.Button3.Enabled AndAlso f.Button4.Enabled AndAlso f.TextBox1.Enabled)
+        Assert.Equal(pages & " / " & pages, f.Label3.Text)
+        Assert.Equal({"DialogForm"}, answered)
         f.Close()
     End Sub
 End Class
