@@ -53,6 +53,18 @@ Public Class Form1Tests
         Return dir
     End Function
 
+    ''' <summary>Lists each link as a chapter 第一章 and starts the download into a new folder, answering its windows.</summary>
+    Private Shared Function StartDownload(f As Form1, ByRef answered As List(Of String), ParamArray links As String()) As String
+        For Each link In links
+            f.ListView1.Items.Add(New ListViewItem({"第一章", link}))
+        Next
+        Dim dir = NewFolder()
+        f.FolderBrowserDialog1.SelectedPath = dir
+        answered = Answer(f)
+        f.Button4.PerformClick()
+        Return dir
+    End Function
+
     <Fact>
     Public Sub ProgramOpensTheMainWindow()
         Dim seen As Form = Nothing
@@ -120,10 +132,8 @@ Public Class Form1Tests
     <Fact>
     Public Sub DownloadPacksTheBook()
         Dim f = FetchList(novel)
-        Dim dir = NewFolder()
-        f.FolderBrowserDialog1.SelectedPath = dir
-        Dim answered = Answer(f)
-        f.Button4.PerformClick()
+        Dim answered As List(Of String) = Nothing
+        Dim dir = StartDownload(f, answered)
         Assert.True(WaitFor(Function() f.Button3.Enabled AndAlso answered.Count = 2))
         Assert.Equal({"DialogForm", "MessageBoxForm"}, answered)
         Assert.Equal("3 / 3", f.Label3.Text)
@@ -151,13 +161,8 @@ Public Class Form1Tests
     <Fact>
     Public Sub DownloadEndsWithRepeatedTitlesAndPicturesThatCannotBeHad()
         Dim f = Open()
-        For Each chapter In {"4", "1"}
-            f.ListView1.Items.Add(New ListViewItem({"第一章", novel & "/" & chapter & ".html"}))
-        Next
-        Dim dir = NewFolder()
-        f.FolderBrowserDialog1.SelectedPath = dir
-        Dim answered = Answer(f)
-        f.Button4.PerformClick()
+        Dim answered As List(Of String) = Nothing
+        Dim dir = StartDownload(f, answered, novel & "/4.html", novel & "/1.html")
         Assert.True(WaitFor(Function() answered.Count = 2))
         Assert.Equal("2 / 2", f.Label3.Text)
         Dim index = Net.WebUtility.HtmlDecode(File.ReadAllText(Path.Combine(dir, "index.html")))
@@ -193,13 +198,8 @@ Public Class Form1Tests
         f.Button5.PerformClick()
         Assert.True(WaitFor(Function() f.Button3.Enabled AndAlso f.Button4.Enabled AndAlso f.TextBox1.Enabled))
         f.ListView1.Items.Clear()
-        For i = 0 To 29
-            f.ListView1.Items.Add(New ListViewItem({"第" & i & "章", novel & "/1.html"}))
-        Next
-        Dim dir = NewFolder()
-        f.FolderBrowserDialog1.SelectedPath = dir
-        Dim answered = Answer(f)
-        f.Button4.PerformClick()
+        Dim answered As List(Of String) = Nothing
+        Dim dir = StartDownload(f, answered, Enumerable.Repeat(novel & "/1.html", 30).ToArray())
         f.Button5.PerformClick()
         ' Without the stop, all 30 chapters are done well within this wait.
         Assert.False(WaitFor(Function() f.Label3.Text = "30 / 30", 5))
