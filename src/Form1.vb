@@ -15,14 +15,14 @@ Public Class Form1
     Private imagefilepath As String = ""
     Private htmlfilepaht As String = ""
     Private Sub Button3_Click(sender As System.Object, e As System.EventArgs) Handles Button3.Click
-        ' An empty box has no address to fetch, and Substring(Length - 1) needs at least one
-        ' character.
         If TextBox2.Text.Trim = "" Then
             Exit Sub
         End If
         Button3.Enabled = False
         Button4.Enabled = False
         TextBox1.Enabled = False
+        ' The box must not be empty here, since Substring(Length - 1) needs at least one
+        ' character.
         If TextBox2.Text.Substring(TextBox2.Text.Length - 1) <> "/" Then
             TextBox2.Text &= "/"
         End If
@@ -105,8 +105,8 @@ Public Class Form1
     ''' </summary>
     Public Sub getwebpageimg(aa As zdl)
         Dim Dddd As New xzwzwt(AddressOf xzwajjj)
-        ' sfjs is checked only here, so items that have already started still finish. One that
-        ' has not is reported as Nothing, so that the run still ends.
+        ' sfjs is checked only here, so items that have already started still finish.
+        ' One that has not is reported as Nothing, so that the run still ends.
         If sfjs = True Then
             Me.Invoke(Dddd, New Object() {Nothing})
             Exit Sub
@@ -165,8 +165,8 @@ Public Class Form1
         If IsNothing(aa) Then
             wzzs = wzzs - 1
         Else
-            ' Row jd must still be the same chapter, which holds because list fetching stays
-            ' disabled during downloads.
+            ' Row jd must still be the same chapter, which holds because list fetching stays disabled
+            ' during downloads.
             ListView1.Items(aa.jd).BackColor = Color.FromArgb(0, 178, 191)
             ListView1.EnsureVisible(aa.jd)
             wzzsa = wzzsa + 1
