@@ -28,8 +28,8 @@ Public Class Form1
         End If
         Dim dddd As Integer = TextBox2.Text.IndexOf(".com") + 4
         zwb = TextBox2.Text.Substring(0, dddd)
-        Dim qqw As New zalsafen.gzjy
-        Dim htmlstring = qqw.a(TextBox2.Text)
+        Dim fetcher As New zalsafen.PageFetcher
+        Dim htmlstring = fetcher.GetHtml(TextBox2.Text)
         ListView1.Items.Clear()
         threada = New Threading.Thread(AddressOf getwebpagelist)
         threada.Start(htmlstring)
@@ -112,8 +112,8 @@ Public Class Form1
             Exit Sub
         End If
         Dim htmlwhds As New HtmlAgilityPack.HtmlDocument
-        Dim cwrn As New zalsafen.gzjy
-        htmlwhds.DocumentNode.InnerHtml = cwrn.a(aa.itemsubtext)
+        Dim fetcher As New zalsafen.PageFetcher
+        htmlwhds.DocumentNode.InnerHtml = fetcher.GetHtml(aa.itemsubtext)
         Dim ddddsd = htmlwhds.DocumentNode.SelectNodes("//img")
         If Not IsNothing(ddddsd) Then
             Dim html = My.Resources.htmle
@@ -245,8 +245,8 @@ Public Class Form1
         Next
         bb = bb.Replace("小说列表", aa)
         Dim Htmlwz As New HtmlAgilityPack.HtmlDocument
-        Dim qqw As New zalsafen.gzjy
-        Htmlwz.DocumentNode.InnerHtml = qqw.a(Me.Invoke(New Func(Of String)(Function() TextBox2.Text)))
+        Dim fetcher As New zalsafen.PageFetcher
+        Htmlwz.DocumentNode.InnerHtml = fetcher.GetHtml(Me.Invoke(New Func(Of String)(Function() TextBox2.Text)))
         Dim ddd = Htmlwz.DocumentNode.SelectSingleNode("//div/h1")
         If Not IsNothing(ddd) Then
             bb = bb.Replace("小说名称", htmltext(ddd.InnerText))

@@ -1,4 +1,4 @@
-Public Class gzjyTests
+Public Class PageFetcherTests
     <Fact>
     Public Sub PagesAreReadInTheCharsetTheyDeclare()
         Dim listener As New Net.HttpListener
@@ -20,9 +20,9 @@ Public Class gzjyTests
                                                  Next
                                              End Sub) With {.IsBackground = True}
         server.Start()
-        Dim reader As New zalsafen.gzjy
+        Dim reader As New zalsafen.PageFetcher
         For Each page In pages.Keys
-            Assert.EndsWith("<p>示例</p>", reader.a("http://127.0.0.1:18081" & page))
+            Assert.EndsWith("<p>示例</p>", reader.GetHtml("http://127.0.0.1:18081" & page))
         Next
         listener.Stop()
     End Sub

@@ -2,12 +2,12 @@ Namespace zalsafen
     ''' <summary>
     ''' Fetches web pages for the list, the index and the chapters.
     ''' </summary>
-    Public Class gzjy
+    Public Class PageFetcher
         ''' <summary>
         ''' Downloads the page at url and decodes it with the charset that it declares: the
         ''' Content-Type header's, else its meta tag's, else UTF-8. A page that can't be had gives "".
         ''' </summary>
-        Public Function a(url As String) As String
+        Public Function GetHtml(url As String) As String
             Try
                 Using wc As New System.Net.WebClient
                     Dim data = wc.DownloadData(url)
