@@ -104,11 +104,11 @@ Public Class Form1
     ''' Runs on a pool thread. jd is both the ListView row and the page file number.
     ''' </summary>
     Public Sub getwebpageimg(aa As zdl)
-        Dim Dddd As New xzwzwt(AddressOf xzwajjj)
+        Dim done As New xzwzwt(AddressOf chapterdone)
         ' sfjs is checked only here, so items that have already started still finish.
         ' One that has not is reported as Nothing, so that the run still ends.
         If sfjs = True Then
-            Me.Invoke(Dddd, New Object() {Nothing})
+            Me.Invoke(done, New Object() {Nothing})
             Exit Sub
         End If
         Dim htmlwhds As New HtmlAgilityPack.HtmlDocument
@@ -157,10 +157,10 @@ Public Class Form1
         End If
         ' Progress is reported even when the page had no img nodes and no file was written, so the
         ' counter can still reach the total.
-        Me.Invoke(Dddd, aa)
+        Me.Invoke(done, aa)
     End Sub
     Private sfjs As Boolean = False
-    Public Sub xzwajjj(aa As zdl)
+    Public Sub chapterdone(aa As zdl)
         ' Nothing is a chapter that 停止下载 kept from starting: it leaves the total.
         If IsNothing(aa) Then
             wzzs = wzzs - 1
@@ -219,7 +219,7 @@ Public Class Form1
         ' through sfjs.
         threada = New System.Threading.Thread(AddressOf scsy)
         threada.Start(Dictionary1)
-        ' Set before the work items are queued, so xzwajjj always compares against the full count.
+        ' Set before the work items are queued, so chapterdone always compares against the full count.
         wzzs = ListView1.Items.Count
         wzzsa = 0
         ' Caps pool worker threads at the chosen number. Below the processor count, the call
