@@ -111,38 +111,37 @@ Public Class Form1
             Me.Invoke(done, New Object() {Nothing})
             Exit Sub
         End If
-        Dim htmlwhds As New HtmlAgilityPack.HtmlDocument
+        Dim chapterpage As New HtmlAgilityPack.HtmlDocument
         Dim fetcher As New zalsafen.PageFetcher
-        htmlwhds.DocumentNode.InnerHtml = fetcher.GetHtml(aa.itemsubtext)
-        Dim ddddsd = htmlwhds.DocumentNode.SelectNodes("//img")
-        If Not IsNothing(ddddsd) Then
+        chapterpage.DocumentNode.InnerHtml = fetcher.GetHtml(aa.itemsubtext)
+        Dim images = chapterpage.DocumentNode.SelectNodes("//img")
+        If Not IsNothing(images) Then
             Dim html = My.Resources.htmle
             html = html.Replace("文章标题", htmltext(aa.itemstext))
             Dim htmla As String = ""
-            For Each tt In ddddsd
+            For Each image In images
                 ' Only img tags whose class is exactly "imagecontent" are saved.
-                If (Not IsNothing(tt)) AndAlso (Not IsNothing(tt.Attributes("src"))) AndAlso (Not IsNothing(tt.Attributes("class"))) AndAlso (tt.Attributes("class").Value = "imagecontent") Then
-                    Dim nowtime = Now
+                If (Not IsNothing(image)) AndAlso (Not IsNothing(image.Attributes("src"))) AndAlso (Not IsNothing(image.Attributes("class"))) AndAlso (image.Attributes("class").Value = "imagecontent") Then
                     ' Example: at 10:12:34.5678 for chapter 7 the name is "12345678_7.gif". The jd
                     ' suffix keeps names of different chapters apart within one tick.
-                    Dim fdsfs As String = nowtime.ToString("mmssffff_") & aa.jd.ToString & ".gif"
+                    Dim imagename As String = Now.ToString("mmssffff_") & aa.jd.ToString & ".gif"
                     Try
-                        My.Computer.Network.DownloadFile(New Uri(New Uri(aa.itemsubtext), tt.Attributes("src").Value), imagefilepath & "\" & fdsfs, "", "", False, 100000, True, FileIO.UICancelOption.DoNothing)
+                        My.Computer.Network.DownloadFile(New Uri(New Uri(aa.itemsubtext), image.Attributes("src").Value), imagefilepath & "\" & imagename, "", "", False, 100000, True, FileIO.UICancelOption.DoNothing)
                     Catch ex As Exception
                     End Try
                     ' A relative src is taken from the chapter's address. Three more tries at most; a
                     ' picture that can't be had is then left missing.
-                    Dim cs As Integer = 0
-                    Do Until File.Exists(imagefilepath & "\" & fdsfs) OrElse cs = 3
+                    Dim tries As Integer = 0
+                    Do Until File.Exists(imagefilepath & "\" & imagename) OrElse tries = 3
                         Application.DoEvents()
-                        cs = cs + 1
+                        tries = tries + 1
                         Try
-                            My.Computer.Network.DownloadFile(New Uri(New Uri(aa.itemsubtext), tt.Attributes("src").Value), imagefilepath & "\" & fdsfs, "", "", False, 100000, True, FileIO.UICancelOption.DoNothing)
+                            My.Computer.Network.DownloadFile(New Uri(New Uri(aa.itemsubtext), image.Attributes("src").Value), imagefilepath & "\" & imagename, "", "", False, 100000, True, FileIO.UICancelOption.DoNothing)
                         Catch ex As Exception
                         End Try
                     Loop
                     ' Relative path from the page folder to the image folder.
-                    htmla = htmla & "<img src='../image/" & fdsfs & "'  />"
+                    htmla = htmla & "<img src='../image/" & imagename & "'  />"
                 End If
             Next
             html = html.Replace("图片内容", htmla)
