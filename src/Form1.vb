@@ -26,8 +26,7 @@ Public Class Form1
         If TextBox2.Text.Substring(TextBox2.Text.Length - 1) <> "/" Then
             TextBox2.Text &= "/"
         End If
-        Dim dddd As Integer = TextBox2.Text.IndexOf(".com") + 4
-        zwb = TextBox2.Text.Substring(0, dddd)
+        zwb = TextBox2.Text.Substring(0, TextBox2.Text.IndexOf(".com") + 4)
         Dim fetcher As New zalsafen.PageFetcher
         Dim htmlstring = fetcher.GetHtml(TextBox2.Text)
         ListView1.Items.Clear()
@@ -46,9 +45,9 @@ Public Class Form1
         ' relative href.
         sb(0) = ("www|www")
         Dim zb As String = Me.Invoke(mylswt, sb)
-        Dim fsdfs = Htmlwz.DocumentNode.SelectNodes("//dl[1]/dd/a")
-        If Not IsNothing(fsdfs) Then
-            For Each tt In fsdfs
+        Dim links = Htmlwz.DocumentNode.SelectNodes("//dl[1]/dd/a")
+        If Not IsNothing(links) Then
+            For Each tt In links
                 If (Not IsNothing(tt)) AndAlso (Not IsNothing(tt.Attributes("title"))) AndAlso (Not IsNothing(tt.Attributes("href"))) Then
                     sb(0) = (tt.Attributes("title").Value)
                     sb(1) = (zb & tt.Attributes("href").Value)
@@ -60,7 +59,7 @@ Public Class Form1
         ' matched.
         sb(0) = "总数"
         sb(1) = ""
-        sb(2) = If(IsNothing(fsdfs), "0", fsdfs.Count.ToString)
+        sb(2) = If(IsNothing(links), "0", links.Count.ToString)
         Me.Invoke(mylswt, sb)
     End Sub
     Private zwb As String = ""
@@ -182,9 +181,9 @@ Public Class Form1
     End Sub
     Private Sub Button4_Click(sender As System.Object, e As System.EventArgs) Handles Button4.Click
         ' Non-numeric text stays 0 and gets the range message.
-        Dim dksjshu As Integer = 0
-        Integer.TryParse(TextBox1.Text, dksjshu)
-        If dksjshu < 1 Or dksjshu > 50 Then
+        Dim threadcount As Integer = 0
+        Integer.TryParse(TextBox1.Text, threadcount)
+        If threadcount < 1 Or threadcount > 50 Then
             MsgBox("请重新设置线程数,线程数限制为: 1 - 50 ")
             Exit Sub
         End If
@@ -210,14 +209,14 @@ Public Class Form1
         Button4.Enabled = False
         TextBox1.Enabled = False
         ' A list, as chapter titles may repeat.
-        Dim Dictionary1 As New List(Of KeyValuePair(Of String, String))
+        Dim chapters As New List(Of KeyValuePair(Of String, String))
         For ai As Integer = 0 To ListView1.Items.Count - 1
-            Dictionary1.Add(New KeyValuePair(Of String, String)(ListView1.Items(ai).Text, ListView1.Items(ai).SubItems(1).Text))
+            chapters.Add(New KeyValuePair(Of String, String)(ListView1.Items(ai).Text, ListView1.Items(ai).SubItems(1).Text))
         Next
         ' threada now holds the index thread, so stopping aborts only that thread; pool items stop
         ' through sfjs.
         threada = New System.Threading.Thread(AddressOf scsy)
-        threada.Start(Dictionary1)
+        threada.Start(chapters)
         ' Set before the work items are queued, so chapterdone always compares against the full count.
         wzzs = ListView1.Items.Count
         wzzsa = 0
@@ -236,11 +235,11 @@ Public Class Form1
     Public Sub scsy(wzlist As List(Of KeyValuePair(Of String, String)))
         Dim bb As String = My.Resources.首页导航
         Dim aa As String = ""
-        Dim hfds As Integer = 0
+        Dim pagenumber As Integer = 0
         For Each webwzlinks As KeyValuePair(Of String, String) In wzlist
-            ' hfds counts from 0 in list order, matching the jd file numbers.
-            aa = aa & "<li><a href='page/" & hfds.ToString & ".html'>" & htmltext(webwzlinks.Key) & "</a></li>"
-            hfds = hfds + 1
+            ' pagenumber counts from 0 in list order, matching the jd file numbers.
+            aa = aa & "<li><a href='page/" & pagenumber.ToString & ".html'>" & htmltext(webwzlinks.Key) & "</a></li>"
+            pagenumber = pagenumber + 1
         Next
         bb = bb.Replace("小说列表", aa)
         Dim Htmlwz As New HtmlAgilityPack.HtmlDocument
